@@ -79,8 +79,8 @@ Public Class Scanner2Keyboard
         'OPOS Smart_RS232
         For Each cmd As String In My.Application.CommandLineArgs
           If cmd.StartsWith("OPOS=", StringComparison.InvariantCultureIgnoreCase) Then
-            ' Takes the text after the first '=' up to any further '='.
-            _ServiceObjectName = cmd.Split("="c)(1).Trim()
+            ' Takes all the text after the first '='.
+            _ServiceObjectName = cmd.Split(New Char() {"="c}, 2)(1).Trim()
           ElseIf cmd.Equals("StartInTray", StringComparison.InvariantCultureIgnoreCase) Then
             _StartInTray = True
           Else
@@ -164,7 +164,13 @@ Public Class Scanner2Keyboard
 
   ' ------------------------------------------------------------------------------------------------------------------------------
   Private Sub _Scanner_DataEvent(ByVal sender As Object, ByVal e As DataEventArgs) Handles _Scanner.DataEvent
-    ParseData()
+    Try
+      ParseData()
+    Catch ex As Exception
+      ' ParseData did not get to its last line, so the next scan is let through here.
+      Shout(String.Format("ERROR : {0}", ex.Message))
+      _Scanner.DataEventEnabled = True
+    End Try
   End Sub
 
   ' ------------------------------------------------------------------------------------------------------------------------------
