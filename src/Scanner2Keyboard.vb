@@ -137,6 +137,8 @@ Public Class Scanner2Keyboard
     Catch ex As Exception
       Shout(String.Format("ERROR : Could not connect with OPOS Service '{0}'", _ServiceObjectName))
       Shout(ex.Message)
+      ' A device that was opened is closed again, which also ends a claim that was made.
+      If _Scanner IsNot Nothing AndAlso _Scanner.State <> ControlState.Closed Then _Scanner.Close()
     End Try
 
   End Sub
@@ -296,6 +298,10 @@ Public Class Scanner2Keyboard
     tsmiShowHide_Click(sender, e)
   End Sub
 
+  Private Sub Scanner2Keyboard_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+    If _Scanner IsNot Nothing AndAlso _Scanner.State <> ControlState.Closed Then _Scanner.Close()
+  End Sub
+
   Private Sub tsmiQuit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles tsmiQuit.Click
     Me.Close()
   End Sub
@@ -305,6 +311,8 @@ Public Class Scanner2Keyboard
       Me.Hide()
     Else
       Me.Show()
+      ' A window that minimizing hid is still minimized, so it is restored as it is shown.
+      If (Me.WindowState = FormWindowState.Minimized) Then Me.WindowState = FormWindowState.Normal
     End If
   End Sub
 

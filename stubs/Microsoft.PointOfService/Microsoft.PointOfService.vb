@@ -7,6 +7,11 @@ Public Enum DeviceCompatibilities
   OposAndCompatibilityLevel1
 End Enum
 
+Public Enum ControlState
+  Closed
+  Idle
+End Enum
+
 Public Class DeviceInfo
 
   Public ReadOnly Property Type As String
@@ -61,6 +66,7 @@ Public Class Scanner
   Public Event ErrorEvent As EventHandler(Of DeviceErrorEventArgs)
 
   Public Property DecodeData As Boolean
+  Public ReadOnly Property State As ControlState = ControlState.Closed
   Public Property ScanDataLabel As Byte() = New Byte() {}
 
   Private ReadOnly _Device As DeviceInfo
@@ -77,6 +83,21 @@ Public Class Scanner
 
   ' There is no device to open: the scanner is only its queue of scans.
   Public Sub Open()
+    _State = ControlState.Idle
+  End Sub
+
+  ' Ends the claim, if one is held, and delivers no more scans.
+  Public Sub Close()
+    SyncLock _Claimed
+      If _Claim IsNot Nothing Then
+        _Claimed.Remove(_Device.ServiceObjectName)
+        _Claim.Dispose()
+        _Claim = Nothing
+      End If
+    End SyncLock
+    _DeviceEnabled = False
+    _DataEventEnabled = False
+    _State = ControlState.Closed
   End Sub
 
   ' Holds a locked file named after the service in the temp folder, which keeps other processes

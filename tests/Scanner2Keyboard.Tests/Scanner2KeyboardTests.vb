@@ -148,6 +148,9 @@ Public Class Scanner2KeyboardTests
     form.WindowState = FormWindowState.Minimized
     WaitFor(Function() Not form.Visible)
     Assert.False(form.Visible)
+    form.tsmiShowHide.PerformClick()
+    WaitFor(Function() form.WindowState = FormWindowState.Normal)
+    Assert.Equal(FormWindowState.Normal, form.WindowState)
     form.tsmiQuit.PerformClick()
     Assert.True(form.IsDisposed)
   End Sub
