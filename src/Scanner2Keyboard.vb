@@ -98,6 +98,10 @@ Public Class Scanner2Keyboard
 
   End Sub 'New
 
+#End Region ' Constructor
+
+#Region " Private Methods "
+
   ' ------------------------------------------------------------------------------------------------------------------------------
   Private Sub InitScanner()
 
