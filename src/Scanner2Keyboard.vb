@@ -193,16 +193,16 @@ Public Class Scanner2Keyboard
     '  http://msdn.microsoft.com/en-gb/library/windows/desktop/ms646304%28v=vs.85%29.aspx
 
     ' Shift Down
-    keybd_event(16, 0, KEYEVENTF_KEYDOWN, 0)
+    keybd_event(Keys.ShiftKey, 0, KEYEVENTF_KEYDOWN, 0)
 
-    ' Key 56 down
-    keybd_event(56, 0, KEYEVENTF_KEYDOWN, 0)
+    ' Key 8 down
+    keybd_event(Keys.D8, 0, KEYEVENTF_KEYDOWN, 0)
 
-    ' Key 56 up
-    keybd_event(56, 0, KEYEVENTF_KEYUP, 0)
+    ' Key 8 up
+    keybd_event(Keys.D8, 0, KEYEVENTF_KEYUP, 0)
 
     'Shift Up
-    keybd_event(16, 0, KEYEVENTF_KEYUP, 0)
+    keybd_event(Keys.ShiftKey, 0, KEYEVENTF_KEYUP, 0)
 
     ' The label is lowercased because letters are always sent without Shift. Keys names letters in
     ' uppercase, hence the ToUpper further down.
@@ -248,19 +248,19 @@ Public Class Scanner2Keyboard
       End If
 
       ' ------------------------------------------------------------------------------------------------------------------------
-      If bUsingShiftKey Then keybd_event(16, 0, KEYEVENTF_KEYDOWN, 0)
+      If bUsingShiftKey Then keybd_event(Keys.ShiftKey, 0, KEYEVENTF_KEYDOWN, 0)
       ' Key Down
-      keybd_event(CByte(nKeyCode), 0, KEYEVENTF_KEYDOWN, 0)
+      keybd_event(nKeyCode, 0, KEYEVENTF_KEYDOWN, 0)
       ' Key Up
-      keybd_event(CByte(nKeyCode), 0, KEYEVENTF_KEYUP, 0)
+      keybd_event(nKeyCode, 0, KEYEVENTF_KEYUP, 0)
       ' ------------------------------------------------------------------------------------------------------------------------
-      If bUsingShiftKey Then keybd_event(16, 0, KEYEVENTF_KEYUP, 0)
+      If bUsingShiftKey Then keybd_event(Keys.ShiftKey, 0, KEYEVENTF_KEYUP, 0)
       ' ------------------------------------------------------------------------------------------------------------------------
     Next
 
     ' Cr
-    keybd_event(13, 0, KEYEVENTF_KEYDOWN, 0)
-    keybd_event(13, 0, KEYEVENTF_KEYUP, 0)
+    keybd_event(Keys.Return, 0, KEYEVENTF_KEYDOWN, 0)
+    keybd_event(Keys.Return, 0, KEYEVENTF_KEYUP, 0)
 
     ' OPOS clears DataEventEnabled each time a data event fires, so it must be set again here or
     ' only the first scan would ever arrive.
