@@ -30,7 +30,6 @@ Public Class Scanner2Keyboard
   Private Const K_LinesToKeepInLog As Int32 = 100
   Private nScans As UInt64 = 0
 
-  ' Now these are constants ...
   Private Const KEYEVENTF_KEYDOWN As Integer = &H0
   Private Const KEYEVENTF_KEYUP As Integer = &H2
 
@@ -219,7 +218,7 @@ Public Class Scanner2Keyboard
         ' A digit such as "7" parses to Keys.D7, the top-row key rather than the numeric keypad.
         nKeyCode = [Enum].Parse(GetType(Keys), String.Format("D{0}", sChar))
       ElseIf K_Letters.IndexOf(sChar) >= 0 Then
-        nKeyCode = [Enum].Parse(GetType(Keys), String.Format("{0}", sChar.ToUpper))
+        nKeyCode = [Enum].Parse(GetType(Keys), sChar.ToUpper)
       ElseIf K_SpecialChars.IndexOf(sChar) >= 0 Then
         ' "=" and "+" share one key, and "%" and "!" are Shift plus a digit. These mappings assume
         ' the active keyboard layout puts those characters there.
